@@ -55,15 +55,15 @@ namespace CSFFmpeg.Tests
             return ffmpeg;
         }
 
-        private int LineCount()
+        private string[] Lines()
         {
-            lock (_lines) return _lines.Count;
+            lock (_lines) return _lines.ToArray();
         }
 
         private void WaitForProgressLine()
         {
             Stopwatch watch = Stopwatch.StartNew();
-            while (!_lines.ToArray().Any(l => l.Contains("time=")) && watch.Elapsed.TotalSeconds < 30) Thread.Sleep(50);
+            while (!Lines().Any(l => l.Contains("time=")) && watch.Elapsed.TotalSeconds < 30) Thread.Sleep(50);
         }
 
         [Fact]
@@ -163,9 +163,9 @@ namespace CSFFmpeg.Tests
 
             ffmpeg.Pause();
             Thread.Sleep(300);
-            int paused = LineCount();
+            int paused = Lines().Length;
             Thread.Sleep(1500);
-            Assert.Equal(paused, LineCount());
+            Assert.Equal(paused, Lines().Length);
             Assert.False(_done.IsSet);
 
             ffmpeg.Resume();
