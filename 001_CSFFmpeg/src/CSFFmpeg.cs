@@ -13,7 +13,8 @@ namespace CSFFmpeg
     {
         /// <summary>
         /// One command object serves Open, Run and RunAsync. Each call overwrites Command and
-        /// Arguments, so an instance runs one process at a time.
+        /// Arguments, so an instance runs one process at a time. Run starts a new one, so the
+        /// handlers it adds serve only that run.
         /// </summary>
         private CSCommand.CommandLine _CSCommand;
         /// <summary>
@@ -63,11 +64,11 @@ namespace CSFFmpeg
         public TimeSpan FromTime { get; set; }
 
         /// <summary>
-        /// Start from 00:01:00 (-ss).
+        /// Length of 00:01:00 (-t).
         /// </summary>
         [System.ComponentModel.Browsable(true)]
         [System.ComponentModel.ReadOnly(false)]
-        [System.ComponentModel.Description("Start from 00:01:00 (-ss).")]
+        [System.ComponentModel.Description("Length of 00:01:00 (-t).")]
         [System.ComponentModel.Category("CSFFmpeg")]
         [System.ComponentModel.DisplayName("LengthTime")]
         public TimeSpan LengthTime { get; set; }
@@ -306,6 +307,8 @@ namespace CSFFmpeg
             // Convert.ToChar(34) is the double quote, which keeps a path containing spaces as one
             // argument.
             _args += " -i " + Convert.ToChar(34) + FileSource + Convert.ToChar(34);
+            if (FromTime != TimeSpan.Zero) _args += " -ss " + FromTime;
+            if (LengthTime != TimeSpan.Zero) _args += " -t " + LengthTime;
             
             if (VideoCodec != "") _args += " -c:v " + VideoCodec;
             if (VideoBitrate != "") _args += " -b:v " + VideoBitrate;
@@ -396,6 +399,7 @@ namespace CSFFmpeg
         /// </summary>
         public void Run()
         {
+            _CSCommand = new CSCommand.CommandLine();
             _CSCommand.Command = FFmpegLibsPath + @"/" + FileNameFFmpeg;
             _CSCommand.Arguments = GetArgs();
 
@@ -417,7 +421,8 @@ namespace CSFFmpeg
                 OperationOutput?.Invoke(this, s);
 
                 // The Duration match fills _duration, which the progress percentage below divides
-                // by, so the duration must be read before any time value can become a percentage.
+                // by, so the duration must be read before any time value can become a percentage,
+                // and a time value without a duration gives none.
                 string s_FileSource = GetRegexValue(s, RegexKey.Duration, RegexGroup.Two);
                 if (s_FileSource != "")
                 {
@@ -430,7 +435,7 @@ namespace CSFFmpeg
                 }
 
                 string s_time =  GetRegexValue(s, RegexKey.Time, RegexGroup.Two);
-                if (s_time != "")
+                if (s_time != "" && _duration != TimeSpan.Zero)
                 {
                     TimeSpan _time_current = TimeSpan.Parse(GetRegexValue(s, RegexKey.Time, RegexGroup.Two)); ;
                     // Math.Round rounds halves to even, so 12.5 percent reports as 12. Worked

@@ -88,6 +88,10 @@ namespace CSFFmpeg.Tests
             ffmpeg.VideoResolutionY = "";
             Assert.DoesNotContain(" -s ", ffmpeg.GetArgs());
 
+            ffmpeg.FromTime = TimeSpan.FromSeconds(1.5);
+            ffmpeg.LengthTime = TimeSpan.FromMinutes(1);
+            Assert.StartsWith("-y -i \"" + source + "\" -ss 00:00:01.5000000 -t 00:01:00 -c:v", ffmpeg.GetArgs());
+
             ffmpeg.ArgsDirect = "-version";
             Assert.Equal("-version", ffmpeg.GetArgs());
         }
@@ -145,6 +149,12 @@ namespace CSFFmpeg.Tests
             Assert.Equal(_progress.OrderBy(p => p), _progress);
             Assert.Equal(100, _progress.Last());
             Assert.True(new FileInfo(ffmpeg.FileDestination).Length > 0);
+
+            // A second run on the same instance reports each line once.
+            _done.Reset();
+            ffmpeg.Run();
+            Assert.True(_done.Wait(TimeSpan.FromSeconds(60)));
+            Assert.Equal(2, Lines().Count(line => line.Contains("Duration: 00:00:03.00")));
         }
 
         [Fact]

@@ -46,6 +46,7 @@ Public Class frmMain
                                                     ' so this handler still works if the event is raised
                                                     ' from another thread.
                                                     Me.Invoke(New Action(Sub() lblStatus.Text = "Done"))
+                                                    DirectCast(source, CSFFmpeg.CSFFmpeg).Dispose()
                                                 End Sub
 
             _CSFFmpeg.Run()
@@ -87,10 +88,11 @@ Public Class frmMain
         If (fileDialog.ShowDialog() = DialogResult.OK) Then
             txtSource.Text = fileDialog.FileName
             Dim argsAuto As String = ""
-            _CSFFmpeg = New CSFFmpeg.CSFFmpeg("UserName", "RegKey", argsAuto)
+            ' A local instance leaves the field to the running job that Stop, Pause and Resume control.
+            Dim mediaFFmpeg As New CSFFmpeg.CSFFmpeg("UserName", "RegKey", argsAuto)
 
             Try
-                Dim mp As MediaProperties = Await _CSFFmpeg.Open(txtSource.Text)
+                Dim mp As MediaProperties = Await mediaFFmpeg.Open(txtSource.Text)
 
                 ' get by specific metadata
                 If mp.Format IsNot Nothing Then
@@ -102,13 +104,10 @@ Public Class frmMain
                     If mp.Format.Tags.FirstOrDefault(Function(tag) Object.Equals(tag.Key, "album")) IsNot Nothing Then Debug.WriteLine(mp.Format.Tags.FirstOrDefault(Function(tag) Object.Equals(tag.Key, "album")).Value)
                     If mp.Format.Tags.FirstOrDefault(Function(tag) Object.Equals(tag.Key, "date")) IsNot Nothing Then Debug.WriteLine(mp.Format.Tags.FirstOrDefault(Function(tag) Object.Equals(tag.Key, "date")).Value)
                 End If
-
-                ' The field is cleared after disposing, so later Stop, Pause or Resume clicks fall
-                ' into their empty Catch blocks.
-                _CSFFmpeg.Dispose()
-                _CSFFmpeg = Nothing
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
+            Finally
+                mediaFFmpeg.Dispose()
             End Try
         End If
     End Sub
@@ -123,11 +122,11 @@ Public Class frmMain
             ' RunAsync gives the whole output at once, and it replaces the box's text rather than
             ' being appended.
             txtResults.Text = results
-
-            _CSFFmpeg.Dispose()
-            _CSFFmpeg = Nothing
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            _CSFFmpeg?.Dispose()
+            _CSFFmpeg = Nothing
         End Try
     End Sub
 End Class
