@@ -366,15 +366,15 @@ namespace CSFFmpeg
         private string GetRegexValue(string line, RegexKey regexKey, RegexGroup regexGroup)
         {
             string ret = "";
-            string _origianl = "";
+            string _replaced = "";
 
             RegexPattern _RegexPattern = new RegexPattern();
             RegexPattern.RegexSearchPattern _RegexSearchPattern = _RegexPattern.GetValue(regexKey);
 
             if (line != null)
             {
-                _origianl = Regex.Replace(line, _RegexSearchPattern.OriginalKey, _RegexSearchPattern.ReplaceKey);
-                Match match = Regex.Match(_origianl, _RegexSearchPattern.RegexSearchKey);
+                _replaced = Regex.Replace(line, _RegexSearchPattern.OriginalKey, _RegexSearchPattern.ReplaceKey);
+                Match match = Regex.Match(_replaced, _RegexSearchPattern.RegexSearchKey);
                 ret = match.Groups[(int)regexGroup].Value;
             }
             return ret;
@@ -423,12 +423,12 @@ namespace CSFFmpeg
                 // The Duration match fills _duration, which the progress percentage below divides
                 // by, so the duration must be read before any time value can become a percentage,
                 // and a time value without a duration gives none.
-                string s_FileSource = GetRegexValue(s, RegexKey.Duration, RegexGroup.Two);
-                if (s_FileSource != "")
+                string s_duration = GetRegexValue(s, RegexKey.Duration, RegexGroup.Two);
+                if (s_duration != "")
                 {
                     // TimeSpan.Parse throws FormatException if the matched text is not a valid
                     // time span, and that exception is raised inside the output handler.
-                    _duration = TimeSpan.Parse(s_FileSource);
+                    _duration = TimeSpan.Parse(s_duration);
                     // OperationStart is raised here as well as after Start below, so subscribers
                     // can get it more than once per run.
                     OperationStart?.Invoke(this);
