@@ -243,8 +243,7 @@ namespace CSFFmpeg
                 string _dir = Path.GetDirectoryName(Assembly.GetEntryAssembly().Location);
                 if (_dir != null)
                 {
-                    string _path = Path.Combine(_dir, Path.Combine(Path.Combine(@"CSPlugins", @"FFmpeg"),  IntPtr.Size == 8 ? @"x64" : @"x86")); 
-                    FFmpegLibsPath = _path; 
+                    FFmpegLibsPath = Path.Combine(_dir, Path.Combine(Path.Combine(@"CSPlugins", @"FFmpeg"),  IntPtr.Size == 8 ? @"x64" : @"x86")); 
                 }
             }
             else FFmpegLibsPath = LibsPath;
@@ -352,9 +351,7 @@ namespace CSFFmpeg
             {
                 // Deserialize throws InvalidOperationException when the text is empty or does not
                 // match MediaProperties, for example when ffprobe prints no XML.
-                CSMediaProperties.MediaProperties MediaProperties = (CSMediaProperties.MediaProperties)serializer.Deserialize(xmlReader);
-
-                return MediaProperties;
+                return (CSMediaProperties.MediaProperties)serializer.Deserialize(xmlReader);
             }
         }
 
@@ -388,9 +385,7 @@ namespace CSFFmpeg
         {
             _CSCommand.Command = FFmpegLibsPath + @"/" + FileNameFFmpeg;
             _CSCommand.Arguments = GetArgs();
-            string ret = await _CSCommand.StartAsyncStandard();
-
-            return ret;
+            return await _CSCommand.StartAsyncStandard();
         }
 
         /// <summary>
@@ -437,7 +432,7 @@ namespace CSFFmpeg
                 string s_time =  GetRegexValue(s, RegexKey.Time, RegexGroup.Two);
                 if (s_time != "" && _duration != TimeSpan.Zero)
                 {
-                    TimeSpan _time_current = TimeSpan.Parse(GetRegexValue(s, RegexKey.Time, RegexGroup.Two)); ;
+                    TimeSpan _time_current = TimeSpan.Parse(s_time);
                     // Math.Round rounds halves to even, so 12.5 percent reports as 12. Worked
                     // example: time 00:00:45 against a duration of 00:01:30 gives 100 * 45000 /
                     // 90000 = 50.
