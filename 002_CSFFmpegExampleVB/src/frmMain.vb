@@ -18,11 +18,11 @@ Public Class frmMain
 
     Private Sub cmdRun_Click(sender As Object, e As EventArgs) Handles cmdRun.Click
         Try
-            Dim argsAuto As String = "", argsDirect As String = txtArguments.Text
+            Dim libsPath As String = ""
             ' Each run replaces the stored instance, so Stop, Pause and Resume act only on the
             ' latest one.
-            _CSFFmpeg = New CSFFmpeg.CSFFmpeg("UserName", "RegKey", argsAuto)
-            _CSFFmpeg.ArgsDirect = argsDirect
+            _CSFFmpeg = New CSFFmpeg.CSFFmpeg("UserName", "RegKey", libsPath)
+            _CSFFmpeg.ArgsDirect = txtArguments.Text
 
             AddHandler _CSFFmpeg.OperationOutput,
                 Sub(source As Object, ByVal outputLine As String)
@@ -87,9 +87,9 @@ Public Class frmMain
         Dim fileDialog As New OpenFileDialog()
         If (fileDialog.ShowDialog() = DialogResult.OK) Then
             txtSource.Text = fileDialog.FileName
-            Dim argsAuto As String = ""
+            Dim libsPath As String = ""
             ' A local instance leaves the field to the running job that Stop, Pause and Resume control.
-            Dim mediaFFmpeg As New CSFFmpeg.CSFFmpeg("UserName", "RegKey", argsAuto)
+            Dim mediaFFmpeg As New CSFFmpeg.CSFFmpeg("UserName", "RegKey", libsPath)
 
             Try
                 Dim mp As MediaProperties = Await mediaFFmpeg.Open(txtSource.Text)
@@ -114,8 +114,8 @@ Public Class frmMain
 
     Private Async Sub cmdRunAsync_Click(sender As Object, e As EventArgs) Handles cmdRunAsync.Click
         Try
-            Dim argsAuto As String = ""
-            _CSFFmpeg = New CSFFmpeg.CSFFmpeg("UserName", "RegKey", argsAuto)
+            Dim libsPath As String = ""
+            _CSFFmpeg = New CSFFmpeg.CSFFmpeg("UserName", "RegKey", libsPath)
             _CSFFmpeg.ArgsDirect = txtArguments.Text
 
             Dim results As String = Await _CSFFmpeg.RunAsync()

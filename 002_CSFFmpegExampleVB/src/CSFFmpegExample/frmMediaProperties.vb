@@ -7,9 +7,9 @@ Public Partial Class frmMediaProperties
         InitializeComponent()
     End Sub
     Public Async Sub LoadMediaFile(MediaFile As String)
-        Dim email As String = ""
-        Dim registration As New CSFFmpeg.CSFFmpeg("UserName", "RegKey", email)
-        Dim MediaProperties = Await registration.Open(MediaFile)
+        Dim libsPath As String = ""
+        Dim mediaFFmpeg As New CSFFmpeg.CSFFmpeg("UserName", "RegKey", libsPath)
+        Dim MediaProperties = Await mediaFFmpeg.Open(MediaFile)
         ' A Nothing Format means the file could not be opened, so return before reading streams or
         ' tags.
         If MediaProperties.Format Is Nothing Then
